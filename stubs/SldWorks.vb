@@ -14,8 +14,7 @@ Public Class SldWorks
         Get
             Dim path As String = Environment.GetEnvironmentVariable("SLDWORKS_ACTIVE_DOC")
             If Docs.Count = 0 AndAlso IO.File.Exists(path) Then Docs.Add(New ModelDoc2(path, Nothing))
-            If Docs.Count = 0 Then Return Nothing
-            Return Docs(Docs.Count - 1)
+            Return Docs.LastOrDefault()
         End Get
     End Property
 
@@ -32,8 +31,9 @@ Public Class SldWorks
             Return Nothing
         End If
         errors = 0
-        Docs.Add(New ModelDoc2(fileName, configuration))
-        Return Docs(Docs.Count - 1)
+        Dim doc As New ModelDoc2(fileName, configuration)
+        Docs.Add(doc)
+        Return doc
     End Function
 
     Public Sub CloseDoc(ByVal name As String)

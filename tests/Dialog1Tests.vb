@@ -8,6 +8,7 @@ Public Class Dialog1Tests
 
     Private ReadOnly Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
     Private ReadOnly Messages As New StringWriter
+    Private ReadOnly StandardError As TextWriter = Console.Error
     Private ReadOnly LogFile As String = Path.Combine(Folder, "Log_Separer_Configuration.txt")
     Private ReadOnly Part As String = "config" & vbTab & "A" & vbLf & "config" & vbTab & "A1" & vbTab & "A" & vbLf & "config" & vbTab & "B" & vbLf &
         "feature" & vbTab & "F1" & vbTab & "B" & vbLf & "feature" & vbTab & "F2" & vbTab & "A" & vbLf & "designtable"
@@ -18,7 +19,7 @@ Public Class Dialog1Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Console.SetError(New StreamWriter(Console.OpenStandardError()) With {.AutoFlush = True})
+        Console.SetError(StandardError)
         Directory.Delete(Folder, True)
     End Sub
 
