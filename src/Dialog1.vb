@@ -73,7 +73,7 @@ Public Class Dialog1
                 ' Extension is not set.
                 Select Case NumType
                     Case 1
-                        If UCase(swModel.GetPathName.Substring(0, 3)) = "LFP" Then
+                        If UCase(swModel.GetPathName).EndsWith("LFP") Then
                             Extension = ".sldlfp"
                         Else
                             Extension = ".sldprt"
@@ -206,6 +206,7 @@ Public Class Dialog1
                     Log(vbTab & "Ouverture du fichier : réussie")
                 Else
                     Log(vbTab & "Ouverture du fichier : échouée")
+                    Continue For
                 End If
                 ' The return value is not read.
                 bRet2 = SuppressFeature(swDoc)

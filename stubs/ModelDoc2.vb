@@ -41,10 +41,10 @@ Public Class ModelDoc2
         Return FileName.Substring(FileName.LastIndexOfAny({"\"c, "/"c}) + 1)
     End Function
 
-    ''' <summary>1 for a part, 2 for an assembly, 0 for any other file.</summary>
+    ''' <summary>1 for a part (a library feature part is one too), 2 for an assembly, 0 for any other file.</summary>
     Public Shadows Function [GetType]() As Integer
         Select Case LCase(IO.Path.GetExtension(FileName))
-            Case ".sldprt" : Return 1
+            Case ".sldprt", ".sldlfp" : Return 1
             Case ".sldasm" : Return 2
             Case Else : Return 0
         End Select

@@ -89,10 +89,11 @@ Public Class Dialog1Tests
     End Sub
 
     <Fact>
-    Public Sub AnAssemblyGivesAssemblyCopies()
+    Public Sub AnAssemblyOrALibraryFeaturePartGivesCopiesOfItsOwnType()
         Dim dialog As Dialog1 = Open("P.sldasm", "config" & vbTab & "A" & vbLf & "config" & vbTab & "B" & vbLf & "feature" & vbTab & "F" & vbTab & "B")
         Find(Of Button)(dialog, "OK_Button").PerformClick()
-        Assert.Equal({"P-A.sldasm", "P-B.sldasm", "P.sldasm"}, Files())
+        Find(Of Button)(Open("L.sldlfp", "config" & vbTab & "A"), "OK_Button").PerformClick()
+        Assert.Equal({"L-A.sldlfp", "L.sldlfp", "P-A.sldasm", "P-B.sldasm", "P.sldasm"}, Files())
         Assert.Equal({"config" & vbTab & "B" & vbTab}, Lines("P-B.sldasm"))
     End Sub
 
