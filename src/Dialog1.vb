@@ -15,7 +15,6 @@ Public Class Dialog1
     Dim OnlyPath As String
     Dim FileName As String
     Dim PosBackSlash As Long
-    Dim bRet As Boolean
     ''' <summary>
     ''' Characters removed from configuration names before they are used as file names. This array
     ''' is filled in Dialog1_Load, and VerifNomFichier relies on that.
@@ -136,7 +135,6 @@ Public Class Dialog1
         Dim FileErrors As Integer = 0
         Dim FileWarnings As Integer = 0
         Dim iCountConfig As Long
-        Dim bRet2 As Boolean
         Log("Début du traitement...")
         Try
             Log("Récupération du fichier de base...")
@@ -208,8 +206,7 @@ Public Class Dialog1
                     Log(vbTab & "Ouverture du fichier : échouée")
                     Continue For
                 End If
-                ' The return value is not read.
-                bRet2 = SuppressFeature(swDoc)
+                SuppressFeature(swDoc)
                 Log("Sauvegarde du fichier : " & swDoc.GetPathName)
                 swDoc.Save3(1, Errors, Warnings)
                 If Errors <> 0 Then
